@@ -263,19 +263,15 @@ Public Class WebGatewayManager
 
         Try
 
+            ' The task name contains spaces, so it is quoted as in the other schtasks calls.
             Dim processInfo As New ProcessStartInfo With {
                 .FileName = "schtasks.exe",
+                .Arguments = "/Query /TN """ & TaskName & """",
                 .UseShellExecute = False,
                 .CreateNoWindow = True,
                 .RedirectStandardOutput = True,
                 .RedirectStandardError = True
             }
-
-            ' ArgumentList quotes each element itself, so the task name with spaces needs no
-            ' manual quoting here.
-            processInfo.ArgumentList.Add("/Query")
-            processInfo.ArgumentList.Add("/TN")
-            processInfo.ArgumentList.Add(TaskName)
 
             Using childProcess As Process =
                 Process.Start(processInfo)
