@@ -112,7 +112,7 @@ Public Class WebGatewayManager
             "/SC ONSTART " &
             "/RU SYSTEM " &
             "/RL HIGHEST " &
-            "/TR ""\""" & ScriptPath & "\"""
+            "/TR ""\""" & ScriptPath & "\"""""
 
             Using childProcess As Process =
             Process.Start(
