@@ -24,18 +24,35 @@ Public Class SetupJobTests
     End Sub
 
     <Fact>
-    Public Sub InstallOnFreshMachineInstallsPythonWebsockifyNoVNCThenStopsAtUltraVNC()
+    Public Sub InstallOnFreshMachineRunsEveryStepThenRepairFindsThemInstalled()
         Using machine As New StandInMachine(), form As New frmMain()
             form.Show()
             form.btnInstall.PerformClick()
 
-            StandInMachine.AssertInOrder(form.txtLog.Text, "Starting installation...", "Installing Python...",
-                "Python installation completed.", "websockify", "Installing noVNC...", "noVNC installation completed.",
-                "Installing UltraVNC...", "ERROR: UltraVNC installation failed: ")
-            Assert.DoesNotContain("Firewall", form.txtLog.Text.Substring(form.txtLog.Text.IndexOf("Starting installation...")))
+            StandInMachine.AssertInOrder(form.txtLog.Text, "Starting installation...", "Python installation completed.",
+                "websockify", "noVNC installation completed.", "UltraVNC installation completed.",
+                "UltraVNC service installed successfully.", "Windows Firewall configured.", "Web Gateway startup configured.",
+                "Web Gateway started.", "Installation completed successfully.")
             Assert.True(File.Exists(Path.Combine(machine.WindowsFolder, "py")))
-            Assert.True(File.Exists(Path.Combine(NoVNCManager.GetWebFolder(), "vnc.html")))
-            Assert.True(form.btnInstall.Enabled)
+            For Each row In {form.lblUltraVNC, form.lblNoVNC, form.lblWebsockify, form.lblFirewall, form.lblGateway}
+                Assert.Equal(Color.Green, row.ForeColor)
+            Next
+            Assert.Equal("Running", form.lblUltraVNC.Text)
+            Assert.Equal("Installed", form.lblNoVNC.Text)
+            Assert.Equal("Installed", form.lblWebsockify.Text)
+            Assert.Equal("Configured", form.lblFirewall.Text)
+            Assert.Equal("Running", form.lblGateway.Text)
+            Using web As New Net.WebClient()
+                Assert.Contains("<title>noVNC</title>", web.DownloadString("http://127.0.0.1:6080/vnc.html"))
+            End Using
+            Assert.Contains("Installation completed successfully.", machine.NewLogText())
+
+            form.txtLog.Clear()
+            form.btnInstall.PerformClick()
+
+            StandInMachine.AssertInOrder(form.txtLog.Text, "Python is already installed.", "websockify is already installed.",
+                "noVNC is already installed.", "UltraVNC is already installed.", "UltraVNC service is already installed.",
+                "Windows Firewall is already configured.", "Web Gateway started.", "Installation completed successfully.")
         End Using
     End Sub
 

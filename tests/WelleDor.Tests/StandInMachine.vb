@@ -51,7 +51,7 @@ Public NotInheritable Class StandInMachine
 
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each pidFile In Directory.GetFiles(WindowsFolder, "*.pid", SearchOption.AllDirectories)
-            Using kill = Process.Start("kill", "-KILL -- -" & File.ReadAllText(pidFile).Trim())
+            Using kill = Process.Start("/bin/sh", "-c 'kill -KILL -" & File.ReadAllText(pidFile).Trim() & "'")
                 kill.WaitForExit()
             End Using
         Next
