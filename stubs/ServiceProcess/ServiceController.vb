@@ -1,8 +1,8 @@
-Imports System.IO
-
 ' Stand-in for the Windows service manager, with only the members that UltraVNCManager calls. A
 ' service is registered by the file $WINDIR/Services/NAME.service holding its command line;
 ' NAME.pid holds the id of its process, which is also its process group.
+Imports System.IO
+
 Namespace System.ServiceProcess
 
     Public Enum ServiceControllerStatus
