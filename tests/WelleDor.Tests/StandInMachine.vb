@@ -11,7 +11,6 @@ Public NotInheritable Class StandInMachine
     Implements IDisposable
 
     Public ReadOnly WindowsFolder As String
-    Public ReadOnly ProgramFilesFolder As String
     Private ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "welledor-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly OldPath As String = Environment.GetEnvironmentVariable("PATH")
     Private ReadOnly OldDirectory As String = Environment.CurrentDirectory
@@ -20,14 +19,14 @@ Public NotInheritable Class StandInMachine
 
     Public Sub New()
         WindowsFolder = Directory.CreateDirectory(Path.Combine(Root, "Windows")).FullName
-        ProgramFilesFolder = Directory.CreateDirectory(Path.Combine(Root, "Program Files")).FullName
+        Dim programFiles = Directory.CreateDirectory(Path.Combine(Root, "Program Files")).FullName
         Dim repository As String = AppContext.BaseDirectory
         Do Until Directory.Exists(Path.Combine(repository, "stubs", "bin"))
             repository = Path.GetDirectoryName(repository)
         Loop
         Environment.SetEnvironmentVariable("WINDIR", WindowsFolder)
         Environment.SetEnvironmentVariable("PATH", WindowsFolder & ":" & Path.Combine(repository, "stubs", "bin") & ":" & OldPath)
-        Environment.CurrentDirectory = ProgramFilesFolder
+        Environment.CurrentDirectory = programFiles
         Dim noVncRoot = Path.GetDirectoryName(NoVNCManager.GetWebFolder())
         If Directory.Exists(noVncRoot) Then Directory.Delete(noVncRoot, True)
     End Sub
