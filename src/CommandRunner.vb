@@ -1,7 +1,7 @@
 Public Class CommandRunner
     ''' <summary>
     ''' Starts the program hidden and waits for it to exit, returning only its exit code; the
-    ''' redirected output is never read.
+    ''' redirected output is drained and discarded, so a full pipe cannot stall the program.
     ''' </summary>
     Public Shared Function Run(fileName As String, arguments As String) As Integer
         Using proc As Process = Process.Start(
@@ -14,6 +14,8 @@ Public Class CommandRunner
                 .RedirectStandardError = True
             }
         )
+            proc.BeginOutputReadLine()
+            proc.BeginErrorReadLine()
             proc.WaitForExit()
             Return proc.ExitCode
         End Using

@@ -346,12 +346,14 @@ Public Class UltraVNCManager
     ' ------------------------------------------------------------
     Private Shared Function QuoteArgument(
     ByVal value As String) As String
-        ' Wraps the value in quotes and escapes embedded quotes. For example, ab"c becomes
-        ' "ab\"c".
+        ' Wraps the value in quotes and escapes embedded quotes, doubling the backslashes that
+        ' come before a quote or the closing quote. For example, ab"c becomes "ab\"c" and ab\
+        ' becomes "ab\\".
+        Dim escaped As String =
+            Text.RegularExpressions.Regex.Replace(value, "(\\*)""", "$1$1\""")
+
         Return """" &
-               value.Replace(
-                   """",
-                   "\""") &
+               Text.RegularExpressions.Regex.Replace(escaped, "(\\+)$", "$1$1") &
                """"
     End Function
 

@@ -214,11 +214,14 @@ Public Class WebsockifyManager
                         .RedirectStandardError = True
                     })
 
+                ' Stderr is read alongside stdout, so neither pipe fills while the other is read.
+                Dim stdErrorsRead = childProcess.StandardError.ReadToEndAsync()
+
                 Dim stdOutput As String =
                     childProcess.StandardOutput.ReadToEnd()
 
                 Dim stdErrors As String =
-                    childProcess.StandardError.ReadToEnd()
+                    stdErrorsRead.Result
 
                 childProcess.WaitForExit()
 

@@ -57,6 +57,23 @@ Public Class SetupJobTests
     End Sub
 
     <Fact>
+    Public Sub ChildWritingMoreThanAPipeBufferDoesNotHang()
+        Using machine As New StandInMachine()
+            Dim py = Path.Combine(machine.WindowsFolder, "py")
+            File.WriteAllText(py, "#!/bin/sh" & vbLf & "head -c 200000 /dev/zero | tr '\0' w >&2" & vbLf & "echo Successfully installed websockify" & vbLf)
+            Process.Start("chmod", "+x """ & py & """").WaitForExit()
+
+            Dim install = Threading.Tasks.Task.Run(Function() WebsockifyManager.InstallWebsockify())
+            Assert.True(install.Wait(30000), "InstallWebsockify hangs")
+            Assert.True(install.Result)
+            Assert.Contains("Successfully installed websockify", machine.NewLogText())
+            Dim run = Threading.Tasks.Task.Run(Function() CommandRunner.Run("py", ""))
+            Assert.True(run.Wait(30000), "CommandRunner.Run hangs")
+            Assert.Equal(0, run.Result)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub NoVNCInstallFlattensOneNestedFolder()
         Dim bundled = Path.Combine(AppContext.BaseDirectory, "Resources", "novnc.zip")
         Dim saved = bundled & ".saved"
