@@ -10,8 +10,7 @@ Imports System.Threading
 Public Class WebGatewayManager
 
     ''' <summary>
-    ''' InstallStartupTask and StartGateway repeat this name as literals in their arguments. All
-    ''' three must change together.
+    ''' The scheduled task that runs the gateway script. Every schtasks call here names it.
     ''' </summary>
     Private Const TaskName As String =
     "SYTERIA noVNC Web Gateway"
@@ -108,7 +107,7 @@ Public Class WebGatewayManager
             ' contains a space, together as one /TR value. For example: /TR
             ' "\"C:\ProgramData\SYTERIA noVNC\StartGateway.cmd\"".
             Dim arguments As String =
-            "/Create /F /TN ""SYTERIA noVNC Web Gateway"" " &
+            "/Create /F /TN """ & TaskName & """ " &
             "/SC ONSTART " &
             "/RU SYSTEM " &
             "/RL HIGHEST " &
@@ -186,7 +185,7 @@ Public Class WebGatewayManager
                     .FileName = "schtasks.exe",
                     .Arguments =
                         "/Run " &
-                        "/TN ""SYTERIA noVNC Web Gateway""",
+                        "/TN """ & TaskName & """",
                     .UseShellExecute = False,
                     .CreateNoWindow = True,
                     .RedirectStandardOutput = True,
