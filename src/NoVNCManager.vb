@@ -127,9 +127,6 @@ Public Class NoVNCManager
 
         Catch ex As Exception
 
-            Dim errorMessage As String =
-                ex.Message
-
             SetupLogger.Write(
                 "noVNC installation failed: " &
                 ex.ToString())

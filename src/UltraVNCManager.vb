@@ -11,10 +11,6 @@ Public Class UltraVNCManager
 
     Public Shared Property LastError As String = ""
 
-    Private Shared ReadOnly ProgramFilesFolder As String =
-        Environment.GetFolderPath(
-            Environment.SpecialFolder.ProgramFiles)
-
     ' ------------------------------------------------------------
     ' Locates winvnc.exe in the expected UltraVNC installation
     ' folders.

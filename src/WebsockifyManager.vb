@@ -54,7 +54,6 @@ Public Class WebsockifyManager
                 Dim output As String =
                 childProcess.StandardOutput.ReadToEnd().Trim()
 
-                Dim errors As String =
                 childProcess.StandardError.ReadToEnd()
 
                 childProcess.WaitForExit()
@@ -106,8 +105,7 @@ Public Class WebsockifyManager
                 Dim output As String =
                     childProcess.StandardOutput.ReadToEnd()
 
-                Dim errors As String =
-                    childProcess.StandardError.ReadToEnd()
+                childProcess.StandardError.ReadToEnd()
 
                 '
                 ' Import detection should complete quickly.
