@@ -30,27 +30,27 @@ Partial Class frmMain
         lblHeaderNote = New Label()
         grpStatus = New GroupBox()
         lblStatusTitle = New Label()
-        Label1 = New Label()
+        lblUltraTitle = New Label()
         lblUltraDesc = New Label()
         lblUltraVNC = New Label()
-        Label2 = New Label()
+        lblNoVNCTitle = New Label()
         lblNoVNCDesc = New Label()
         lblNoVNC = New Label()
-        Label3 = New Label()
+        lblWebsockifyTitle = New Label()
         lblWebsockifyDesc = New Label()
         lblWebsockify = New Label()
-        Label4 = New Label()
+        lblFirewallTitle = New Label()
         lblFirewallDesc = New Label()
         lblFirewall = New Label()
-        Label5 = New Label()
+        lblGatewayTitle = New Label()
         lblGatewayDesc = New Label()
         lblGateway = New Label()
         btnInstall = New Button()
         btnCheck = New Button()
-        btnTest = New Button()
+        btnResetPassword = New Button()
         lblRemoteURL = New Label()
         txtURL = New TextBox()
-        Button1 = New Button()
+        btnOpenURL = New Button()
         grpLog = New GroupBox()
         lblActivityTitle = New Label()
         txtLog = New TextBox()
@@ -130,27 +130,27 @@ Partial Class frmMain
         ' 
         grpStatus.BackColor = Color.White
         grpStatus.Controls.Add(lblStatusTitle)
-        grpStatus.Controls.Add(Label1)
+        grpStatus.Controls.Add(lblUltraTitle)
         grpStatus.Controls.Add(lblUltraDesc)
         grpStatus.Controls.Add(lblUltraVNC)
-        grpStatus.Controls.Add(Label2)
+        grpStatus.Controls.Add(lblNoVNCTitle)
         grpStatus.Controls.Add(lblNoVNCDesc)
         grpStatus.Controls.Add(lblNoVNC)
-        grpStatus.Controls.Add(Label3)
+        grpStatus.Controls.Add(lblWebsockifyTitle)
         grpStatus.Controls.Add(lblWebsockifyDesc)
         grpStatus.Controls.Add(lblWebsockify)
-        grpStatus.Controls.Add(Label4)
+        grpStatus.Controls.Add(lblFirewallTitle)
         grpStatus.Controls.Add(lblFirewallDesc)
         grpStatus.Controls.Add(lblFirewall)
-        grpStatus.Controls.Add(Label5)
+        grpStatus.Controls.Add(lblGatewayTitle)
         grpStatus.Controls.Add(lblGatewayDesc)
         grpStatus.Controls.Add(lblGateway)
         grpStatus.Controls.Add(btnInstall)
         grpStatus.Controls.Add(btnCheck)
-        grpStatus.Controls.Add(btnTest)
+        grpStatus.Controls.Add(btnResetPassword)
         grpStatus.Controls.Add(lblRemoteURL)
         grpStatus.Controls.Add(txtURL)
-        grpStatus.Controls.Add(Button1)
+        grpStatus.Controls.Add(btnOpenURL)
         grpStatus.Location = New Point(22, 140)
         grpStatus.Name = "grpStatus"
         grpStatus.Size = New Size(515, 500)
@@ -167,15 +167,15 @@ Partial Class frmMain
         lblStatusTitle.TabIndex = 0
         lblStatusTitle.Text = "System Status"
         ' 
-        ' Label1
+        ' lblUltraTitle
         ' 
-        Label1.AutoSize = True
-        Label1.Font = New Font("Segoe UI", 11F, FontStyle.Bold)
-        Label1.Location = New Point(28, 70)
-        Label1.Name = "Label1"
-        Label1.Size = New Size(75, 20)
-        Label1.TabIndex = 1
-        Label1.Text = "UltraVNC"
+        lblUltraTitle.AutoSize = True
+        lblUltraTitle.Font = New Font("Segoe UI", 11F, FontStyle.Bold)
+        lblUltraTitle.Location = New Point(28, 70)
+        lblUltraTitle.Name = "lblUltraTitle"
+        lblUltraTitle.Size = New Size(75, 20)
+        lblUltraTitle.TabIndex = 1
+        lblUltraTitle.Text = "UltraVNC"
         ' 
         ' lblUltraDesc
         ' 
@@ -197,15 +197,15 @@ Partial Class frmMain
         lblUltraVNC.TabIndex = 3
         lblUltraVNC.Text = "Checking..."
         ' 
-        ' Label2
+        ' lblNoVNCTitle
         ' 
-        Label2.AutoSize = True
-        Label2.Font = New Font("Segoe UI", 11F, FontStyle.Bold)
-        Label2.Location = New Point(28, 125)
-        Label2.Name = "Label2"
-        Label2.Size = New Size(58, 20)
-        Label2.TabIndex = 4
-        Label2.Text = "noVNC"
+        lblNoVNCTitle.AutoSize = True
+        lblNoVNCTitle.Font = New Font("Segoe UI", 11F, FontStyle.Bold)
+        lblNoVNCTitle.Location = New Point(28, 125)
+        lblNoVNCTitle.Name = "lblNoVNCTitle"
+        lblNoVNCTitle.Size = New Size(58, 20)
+        lblNoVNCTitle.TabIndex = 4
+        lblNoVNCTitle.Text = "noVNC"
         ' 
         ' lblNoVNCDesc
         ' 
@@ -227,15 +227,15 @@ Partial Class frmMain
         lblNoVNC.TabIndex = 6
         lblNoVNC.Text = "Checking..."
         ' 
-        ' Label3
+        ' lblWebsockifyTitle
         ' 
-        Label3.AutoSize = True
-        Label3.Font = New Font("Segoe UI", 11F, FontStyle.Bold)
-        Label3.Location = New Point(28, 180)
-        Label3.Name = "Label3"
-        Label3.Size = New Size(87, 20)
-        Label3.TabIndex = 7
-        Label3.Text = "websockify"
+        lblWebsockifyTitle.AutoSize = True
+        lblWebsockifyTitle.Font = New Font("Segoe UI", 11F, FontStyle.Bold)
+        lblWebsockifyTitle.Location = New Point(28, 180)
+        lblWebsockifyTitle.Name = "lblWebsockifyTitle"
+        lblWebsockifyTitle.Size = New Size(87, 20)
+        lblWebsockifyTitle.TabIndex = 7
+        lblWebsockifyTitle.Text = "websockify"
         ' 
         ' lblWebsockifyDesc
         ' 
@@ -257,15 +257,15 @@ Partial Class frmMain
         lblWebsockify.TabIndex = 9
         lblWebsockify.Text = "Checking..."
         ' 
-        ' Label4
+        ' lblFirewallTitle
         ' 
-        Label4.AutoSize = True
-        Label4.Font = New Font("Segoe UI", 11F, FontStyle.Bold)
-        Label4.Location = New Point(28, 235)
-        Label4.Name = "Label4"
-        Label4.Size = New Size(132, 20)
-        Label4.TabIndex = 10
-        Label4.Text = "Windows Firewall"
+        lblFirewallTitle.AutoSize = True
+        lblFirewallTitle.Font = New Font("Segoe UI", 11F, FontStyle.Bold)
+        lblFirewallTitle.Location = New Point(28, 235)
+        lblFirewallTitle.Name = "lblFirewallTitle"
+        lblFirewallTitle.Size = New Size(132, 20)
+        lblFirewallTitle.TabIndex = 10
+        lblFirewallTitle.Text = "Windows Firewall"
         ' 
         ' lblFirewallDesc
         ' 
@@ -287,15 +287,15 @@ Partial Class frmMain
         lblFirewall.TabIndex = 12
         lblFirewall.Text = "Checking..."
         ' 
-        ' Label5
+        ' lblGatewayTitle
         ' 
-        Label5.AutoSize = True
-        Label5.Font = New Font("Segoe UI", 11F, FontStyle.Bold)
-        Label5.Location = New Point(28, 290)
-        Label5.Name = "Label5"
-        Label5.Size = New Size(106, 20)
-        Label5.TabIndex = 13
-        Label5.Text = "Web Gateway"
+        lblGatewayTitle.AutoSize = True
+        lblGatewayTitle.Font = New Font("Segoe UI", 11F, FontStyle.Bold)
+        lblGatewayTitle.Location = New Point(28, 290)
+        lblGatewayTitle.Name = "lblGatewayTitle"
+        lblGatewayTitle.Size = New Size(106, 20)
+        lblGatewayTitle.TabIndex = 13
+        lblGatewayTitle.Text = "Web Gateway"
         ' 
         ' lblGatewayDesc
         ' 
@@ -341,15 +341,15 @@ Partial Class frmMain
         btnCheck.Text = "Run Diagnostic"
         btnCheck.UseVisualStyleBackColor = True
         ' 
-        ' btnTest
+        ' btnResetPassword
         ' 
-        btnTest.Font = New Font("Segoe UI", 9.5F, FontStyle.Bold)
-        btnTest.Location = New Point(25, 400)
-        btnTest.Name = "btnTest"
-        btnTest.Size = New Size(220, 36)
-        btnTest.TabIndex = 8
-        btnTest.Text = "Reset uVNC Password"
-        btnTest.UseVisualStyleBackColor = True
+        btnResetPassword.Font = New Font("Segoe UI", 9.5F, FontStyle.Bold)
+        btnResetPassword.Location = New Point(25, 400)
+        btnResetPassword.Name = "btnResetPassword"
+        btnResetPassword.Size = New Size(220, 36)
+        btnResetPassword.TabIndex = 8
+        btnResetPassword.Text = "Reset uVNC Password"
+        btnResetPassword.UseVisualStyleBackColor = True
         ' 
         ' lblRemoteURL
         ' 
@@ -370,14 +370,14 @@ Partial Class frmMain
         txtURL.Size = New Size(350, 23)
         txtURL.TabIndex = 10
         ' 
-        ' Button1
+        ' btnOpenURL
         ' 
-        Button1.Location = New Point(385, 470)
-        Button1.Name = "Button1"
-        Button1.Size = New Size(95, 27)
-        Button1.TabIndex = 16
-        Button1.Text = "Open"
-        Button1.UseVisualStyleBackColor = True
+        btnOpenURL.Location = New Point(385, 470)
+        btnOpenURL.Name = "btnOpenURL"
+        btnOpenURL.Size = New Size(95, 27)
+        btnOpenURL.TabIndex = 16
+        btnOpenURL.Text = "Open"
+        btnOpenURL.UseVisualStyleBackColor = True
         ' 
         ' grpLog
         ' 
@@ -530,15 +530,15 @@ Partial Class frmMain
     Friend WithEvents lblGateway As Label
     Friend WithEvents btnInstall As Button
     Friend WithEvents btnCheck As Button
-    Friend WithEvents btnTest As Button
+    Friend WithEvents btnResetPassword As Button
     Friend WithEvents txtURL As TextBox
     Friend WithEvents txtLog As TextBox
-    Friend WithEvents Label1 As Label
-    Friend WithEvents Label2 As Label
-    Friend WithEvents Label3 As Label
-    Friend WithEvents Label4 As Label
-    Friend WithEvents Label5 As Label
-    Friend WithEvents Button1 As Button
+    Friend WithEvents lblUltraTitle As Label
+    Friend WithEvents lblNoVNCTitle As Label
+    Friend WithEvents lblWebsockifyTitle As Label
+    Friend WithEvents lblFirewallTitle As Label
+    Friend WithEvents lblGatewayTitle As Label
+    Friend WithEvents btnOpenURL As Button
     Friend WithEvents lblUltraDesc As Label
     Friend WithEvents lblNoVNCDesc As Label
     Friend WithEvents lblWebsockifyDesc As Label

@@ -314,7 +314,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub btnTest_Click(sender As Object, e As EventArgs) Handles btnTest.Click
+    Private Sub btnResetPassword_Click(sender As Object, e As EventArgs) Handles btnResetPassword.Click
 
         ' SetPassword is called with the service stopped.
         If UltraVNCManager.IsServiceRunning() Then
@@ -346,7 +346,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub btnOpenURL_Click(sender As Object, e As EventArgs) Handles btnOpenURL.Click
 
         OpenRemoteURL()
 

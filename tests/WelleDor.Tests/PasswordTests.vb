@@ -27,7 +27,7 @@ Public Class PasswordTests
                     Next
                 End Sub
             timer.Start()
-            form.btnTest.PerformClick()
+            form.btnResetPassword.PerformClick()
         End Using
         Return seen
     End Function
